@@ -181,8 +181,8 @@ Public Class MainForm
                 Dim nodwd As Boolean = False
                 ' The cache for a tweets file is named after it with .dat added, so a.js is cached
                 ' as a.js.dat in data\imgurl.
-                If My.Computer.FileSystem.FileExists(dir & "\data\imgurl\" & filename.Remove(0, filename.LastIndexOf("\"c) + 1) & ".dat") Then
-                    prog = My.Computer.FileSystem.ReadAllText(dir & "\data\imgurl\" & filename.Remove(0, filename.LastIndexOf("\"c) + 1) & ".dat")
+                If My.Computer.FileSystem.FileExists(dir & "\data\imgurl\" & IO.Path.GetFileName(filename) & ".dat") Then
+                    prog = My.Computer.FileSystem.ReadAllText(dir & "\data\imgurl\" & IO.Path.GetFileName(filename) & ".dat")
                     ' The cache is reused only if its first line equals VersionString followed by
                     ' GetSHA1Hashf of the tweets file. Any other header makes the file be parsed
                     ' again.
@@ -207,7 +207,7 @@ Public Class MainForm
                     If Not My.Computer.FileSystem.DirectoryExists(dir & "\data\imgurl") Then
                         My.Computer.FileSystem.CreateDirectory(dir & "\data\imgurl")
                     End If
-                    My.Computer.FileSystem.WriteAllText(dir & "\data\imgurl\" & filename.Remove(0, filename.LastIndexOf("\"c) + 1) & ".dat", prog, False)
+                    My.Computer.FileSystem.WriteAllText(dir & "\data\imgurl\" & IO.Path.GetFileName(filename) & ".dat", prog, False)
                 Else
                     ' This strips the header line. Splitting on both CR and LF leaves empty
                     ' entries between them, and those are skipped.
@@ -687,7 +687,7 @@ Public Class MainForm
                 data = data.Replace("https://pbs.twimg.com/media/", "data\/img\/")
                 ' The rewritten copy goes to tweets2, and the original tweets files stay
                 ' unchanged.
-                My.Computer.FileSystem.WriteAllText(filename.Replace("\data\js\tweets", "\data\js\tweets2"), data, False)
+                My.Computer.FileSystem.WriteAllText(e.Argument & "\data\js\tweets2\" & IO.Path.GetFileName(filename), data, False)
                 filecount += 1
                 prosdata.DoneFile = filecount
                 BackgroundWorker4.ReportProgress(filecount / (files.Count + 2) * 100, prosdata)
@@ -793,10 +793,10 @@ Public Class MainForm
             ' The older archive's names come first and the newer archive's extra names follow.
             ' Each name is processed once.
             For Each outnam In outfiles
-                Comfile.Add(outnam.Remove(0, outnam.LastIndexOf("\"c) + 1))
+                Comfile.Add(IO.Path.GetFileName(outnam))
             Next
             For Each Newnam In Newfiles
-                If Not Comfile.Contains(Newnam.Remove(0, Newnam.LastIndexOf("\"c) + 1)) Then Comfile.Add(Newnam.Remove(0, Newnam.LastIndexOf("\"c) + 1))
+                If Not Comfile.Contains(IO.Path.GetFileName(Newnam)) Then Comfile.Add(IO.Path.GetFileName(Newnam))
             Next
             prosdata.ProessState = AnalyzeProess.Prosessing
             prosdata.AllFile = Comfile.Count
