@@ -89,7 +89,7 @@ namespace Windows.Data.Json
                     return CreateStringValue((string)token);
                 case JTokenType.Integer:
                 case JTokenType.Float:
-                    return CreateNumberValue(Convert.ToDouble(((JValue)token).Value, CultureInfo.InvariantCulture));
+                    return CreateNumberValue((double)token);
                 case JTokenType.Boolean:
                     return CreateBooleanValue((bool)token);
                 case JTokenType.Null:
