@@ -27,7 +27,7 @@ Public Class AnalyzeTweetArchive
                 ' A "Delete_Checker" entry ends the scan, so posts after it are never read.
                 If obj.GetNamedString("id_str") = "Delete_Checker" Then Exit For
                 If obj.GetNamedObject("entities").GetNamedArray("media").Count >= 1 Then
-                    For Each media_urls As JsonValue In obj.GetNamedObject("entities").GetNamedArray("media")
+                    For Each media_urls As IJsonValue In obj.GetNamedObject("entities").GetNamedArray("media")
                         Urls_list_buf.AddLast(media_urls.GetObject.GetNamedString("media_url_https"))
                     Next
                 End If
@@ -67,7 +67,7 @@ Public Class AnalyzeTweetArchive
         Dim data2 = data1.GetNamedArray("tweets")
 
         If data2.Count > 0 Then
-            For Each val As JsonValue In data2
+            For Each val As IJsonValue In data2
                 CallObj = val.GetObject
                 ' "Delete_Checker" entries are skipped here rather than ending the loop.
                 If CallObj.GetNamedString("id_str") = "Delete_Checker" Then Continue For
@@ -102,7 +102,7 @@ Public Class AnalyzeTweetArchive
         Dim stringbuf As String = ""
         Dim tweetIndex_2 = jsondata2.GetNamedArray("tweetIndex")
         If tweetIndex_2.Count > 0 Then
-            For Each val As JsonValue In tweetIndex_2
+            For Each val As IJsonValue In tweetIndex_2
                 obj_buffer = val.GetObject
                 If idisingarray.Contains(obj_buffer.GetNamedString("file_name")) Then
                     Continue For
@@ -116,6 +116,8 @@ Public Class AnalyzeTweetArchive
         End If
         If stringbuf.Length > 0 Then
             stringbuf &= vbLf
+            ' With no existing element to follow, the first entry's comma is dropped.
+            If tweetIndex_1.Count = 0 Then stringbuf = stringbuf.Remove(0, 1)
         End If
 
         ' Splices the new entries in just before data1's last "]", so data1's own text is kept as

@@ -484,8 +484,12 @@ Public Class MainForm
                             If BackgroundWorker2.CancellationPending Then
                                 e.Cancel = True
                                 wc.CancelAsync()
-                                ' The partly written file is deleted so that a later run's
-                                ' FileExists check does not take it as finished.
+                                ' The partly written file is deleted, once the cancelled download
+                                ' has closed it, so that a later run's FileExists check does not
+                                ' take it as finished.
+                                While Not bw2_endFlg
+                                    System.Threading.Thread.Sleep(lastDw)
+                                End While
                                 If My.Computer.FileSystem.FileExists(saveurl) Then
                                     My.Computer.FileSystem.DeleteFile(saveurl)
                                 End If
@@ -549,7 +553,7 @@ Public Class MainForm
         prosdata.doneSize = -1
         prosdata.fileSize = -1
         prosdata.ProessState = AnalyzeProess.Prosessing
-        BackgroundWorker2.ReportProgress(bw2_Current / bw2_Files * 100, prosdata)
+        BackgroundWorker2.ReportProgress(If(bw2_Files = 0, 100, bw2_Current / bw2_Files * 100), prosdata)
         If errdata <> "" Then
             WriteErrorLog(errdata, data.Dir)
         End If
@@ -804,14 +808,16 @@ Public Class MainForm
             Dim filecount As Integer = 0
             For Each filenam In Comfile
                 Dim filename As String = Outdir & "\data\js\tweets\" & filenam
-                ' For names present in the older archive, the newer file's content is written over
+                ' For names present in both archives, the newer file's content is written over
                 ' the older file. Entries that returnNotFondJSONData reports for the older file
-                ' are appended, and an empty result adds nothing.
-                If My.Computer.FileSystem.FileExists(Outdir & "\data\js\tweets\" & filenam) Then
+                ' are appended, and an empty result adds nothing. A name only the older archive has
+                ' is left as it is.
+                If My.Computer.FileSystem.FileExists(Outdir & "\data\js\tweets\" & filenam) And My.Computer.FileSystem.FileExists(Newdir & "\data\js\tweets\" & filenam) Then
                     data = My.Computer.FileSystem.ReadAllText(Newdir & "\data\js\tweets\" & filenam)
                     Dim fti As New System.IO.FileInfo(Newdir & "\data\js\tweets\")
                     TLoader.LoadJSONData("{""tweets"":" & data.Remove(0, data.IndexOf(vbLf)) & "}")
-                    addtext = TLoader.returnNotFondJSONData("{""tweets"":" & My.Computer.FileSystem.ReadAllText(Outdir & "\data\js\tweets\" & filenam).Remove(0, data.IndexOf(vbLf)) & "}")
+                    Dim outdata As String = My.Computer.FileSystem.ReadAllText(Outdir & "\data\js\tweets\" & filenam)
+                    addtext = TLoader.returnNotFondJSONData("{""tweets"":" & outdata.Remove(0, outdata.IndexOf(vbLf)) & "}")
                     If addtext.Length > 0 Then
                         ' The block is inserted before the final character of the newer file's
                         ' text. The file's last character must therefore close the tweet array.

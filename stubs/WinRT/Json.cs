@@ -25,8 +25,9 @@ namespace Windows.Data.Json
     }
 
     /// <summary>
-    /// Any JSON value. Parse makes every member and element one of these, an object or array
-    /// being held as its JsonObject or JsonArray.
+    /// A JSON value. Parse holds each member or element that is a string, number, boolean or null
+    /// as one of these, and each object or array as its JsonObject or JsonArray; JsonValue.Parse
+    /// wraps an object or array at the top in one of these too.
     /// </summary>
     public sealed class JsonValue : IJsonValue
     {
@@ -44,7 +45,11 @@ namespace Windows.Data.Json
         public static JsonValue CreateNumberValue(double input) { return new JsonValue(JsonValueType.Number, input); }
         public static JsonValue CreateStringValue(string input) { return new JsonValue(JsonValueType.String, input); }
 
-        public static JsonValue Parse(string input) { return From(Read(input)); }
+        public static JsonValue Parse(string input)
+        {
+            IJsonValue parsed = From(Read(input));
+            return parsed as JsonValue ?? new JsonValue(parsed.ValueType, parsed);
+        }
 
         public static bool TryParse(string input, out JsonValue result)
         {
@@ -72,7 +77,7 @@ namespace Windows.Data.Json
             }
         }
 
-        internal static JsonValue From(JToken token)
+        internal static IJsonValue From(JToken token)
         {
             switch (token.Type)
             {
@@ -80,11 +85,11 @@ namespace Windows.Data.Json
                     var obj = new JsonObject();
                     foreach (var p in ((JObject)token).Properties())
                         obj[p.Name] = From(p.Value);
-                    return new JsonValue(JsonValueType.Object, obj);
+                    return obj;
                 case JTokenType.Array:
                     var arr = new JsonArray();
                     arr.AddRange(token.Select(From));
-                    return new JsonValue(JsonValueType.Array, arr);
+                    return arr;
                 case JTokenType.String:
                     return CreateStringValue((string)token);
                 case JTokenType.Integer:

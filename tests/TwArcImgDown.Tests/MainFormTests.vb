@@ -159,6 +159,12 @@ Public Class MainFormTests
                 Assert.Equal(ixnono.mb.BarState.Normal, bar.State)
                 Assert.Equal(ixnono.mb.TaskBarState.Normal, CType(TaskbarList.States(form.Handle), ixnono.mb.TaskBarState))
                 Assert.Equal({520UL, 520UL}, TaskbarList.Values(form.Handle))
+
+                ' An archive that links no image runs to the end too.
+                Find(Of TextBox)(form, "textBoxEx1").Text = MakeArchive(NewDir(), New Dictionary(Of String, String()) From {{"2013_01", {Post("2")}}})
+                Find(Of Label)(form, "Label1").Text = ""
+                Find(Of Button)(form, "buttonex1").PerformClick()
+                WaitForEnd(form, Res("Done"))
             End Using
         End Using
     End Sub

@@ -3,7 +3,8 @@ Imports System.IO
 Public Class MergeTests
     <Fact>
     Public Sub MergeWritesTheNewerArchiveIntoTheOlderKeepingThePostsItLacks()
-        Dim older = MakeArchive(NewDir(), New Dictionary(Of String, String()) From {{"2013_01", {Post("1"), Post("2")}}, {"2013_02", {Post("3")}}})
+        Dim older = MakeArchive(NewDir(), New Dictionary(Of String, String()) From {{"2012_12", {Post("0")}}, {"2013_01", {Post("1"), Post("2")}}, {"2013_02", {Post("3")}}})
+        Dim olderOnly = ReadFile(older, "data", "js", "tweets", "2012_12.js")
         Dim newer = MakeArchive(NewDir(), New Dictionary(Of String, String()) From {{"2013_01", {Post("1"), Post("5")}}, {"2013_02", {Post("3"), Post("4")}}, {"2013_03", {Post("6")}}})
         Using form = ShowMainForm()
             Find(Of TextBox)(form, "textBoxEx1").Text = older
@@ -16,9 +17,13 @@ Public Class MergeTests
             Assert.StartsWith(newText.Remove(newText.Length - 1) & ",{""id_str"":""Delete_Checker""", merged)
             Assert.EndsWith("}," & Post("2") & vbCrLf & "]", merged)
             Assert.DoesNotContain("NULL", merged)
-            For Each name In {"tweets\2013_02.js", "tweets\2013_03.js", "payload_details.js", "user_details.js", "tweet_index.js"}
+            For Each name In {"tweets\2013_02.js", "tweets\2013_03.js", "payload_details.js", "user_details.js"}
                 Assert.Equal(ReadFile(newer, "data", "js", name), ReadFile(older, "data", "js", name))
             Next
+            ' A month that only the older archive has is kept, and stays in the index.
+            Assert.Equal(olderOnly, ReadFile(older, "data", "js", "tweets", "2012_12.js"))
+            Dim index = ReadFile(newer, "data", "js", "tweet_index.js")
+            Assert.Equal(index.Insert(index.Length - 1, "," & vbLf & "{""file_name"":""data/js/tweets/2012_12.js"",""var_name"":""tweets_2012_12"",""tweet_count"":0}" & vbLf), ReadFile(older, "data", "js", "tweet_index.js"))
 
             ' The merged archive analyses: its posts up to the marker are read.
             File.WriteAllText(Path.Combine(older, "data", "js", "tweets", "2013_01.js"), merged.Replace(Post("2"), Post("2", "http://127.0.0.1:9/media/gone.jpg")))
