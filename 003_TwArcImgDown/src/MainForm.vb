@@ -816,7 +816,7 @@ Public Class MainForm
                     data = My.Computer.FileSystem.ReadAllText(Newdir & "\data\js\tweets\" & filenam)
                     Dim fti As New System.IO.FileInfo(Newdir & "\data\js\tweets\")
                     TLoader.LoadJSONData("{""tweets"":" & data.Remove(0, data.IndexOf(vbLf)) & "}")
-                    Dim outdata As String = My.Computer.FileSystem.ReadAllText(Outdir & "\data\js\tweets\" & filenam)
+                    Dim outdata As String = My.Computer.FileSystem.ReadAllText(filename)
                     addtext = TLoader.returnNotFondJSONData("{""tweets"":" & outdata.Remove(0, outdata.IndexOf(vbLf)) & "}")
                     If addtext.Length > 0 Then
                         ' The block is inserted before the final character of the newer file's
