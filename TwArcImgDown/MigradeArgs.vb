@@ -2,11 +2,8 @@ Public Structure MigradeArgs
     Public OutDir As String
     Public newDir As String
 
-    ''' <summary>
-    ''' The second argument, named old, is stored in newDir.
-    ''' </summary>
-    Public Sub New(out As String, old As String)
+    Public Sub New(out As String, newDir As String)
         Me.OutDir = out
-        Me.newDir = old
+        Me.newDir = newDir
     End Sub
 End Structure
