@@ -241,7 +241,6 @@ Public Class MainForm
 
         Dim files As Collections.ObjectModel.ReadOnlyCollection(Of String)
         Dim DonwLoadurl As New Collections.Generic.LinkedList(Of String)
-        Dim data As String = ""
         Dim urls() As String
         Dim prog As String = ""
         Dim prosdata As New AnalyzeProessData
@@ -664,10 +663,7 @@ Public Class MainForm
 
 
         Dim files As Collections.ObjectModel.ReadOnlyCollection(Of String)
-        Dim DonwLoadurl As New Collections.Generic.LinkedList(Of String)
         Dim data As String = ""
-        Dim urls() As String
-        Dim prog As String = ""
         Dim prosdata As New AnalyzeProessData
         If Not My.Computer.FileSystem.DirectoryExists(e.Argument & "\data\js\tweets2") Then
             My.Computer.FileSystem.CreateDirectory(e.Argument & "\data\js\tweets2")
@@ -867,7 +863,7 @@ Public Class MainForm
         End If
         ' The merge fills 0 to 100 directly. That is the whole bar for a merge alone, or the first
         ' 100 units of 620 in a full run.
-        ProgressBarEx1.Value = e.ProgressPercentage * 1
+        ProgressBarEx1.Value = e.ProgressPercentage
         UpdateProgress()
     End Sub
 
