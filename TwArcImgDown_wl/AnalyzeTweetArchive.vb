@@ -89,12 +89,12 @@ Public Class AnalyzeTweetArchive
         Dim jsondata1 = JsonObject.Parse("{""tweetIndex"":" & data1.Remove(0, data1.IndexOf("["c)) & "}")
         Dim jsondata2 = JsonObject.Parse("{""tweetIndex"":" & data2.Remove(0, data2.IndexOf("["c)) & "}")
 
-        Dim idisingarray As New List(Of String)
+        Dim file_name_buf As New List(Of String)
         Dim tweetIndex_1 = jsondata1.GetNamedArray("tweetIndex")
         If tweetIndex_1.Count > 0 Then
             For i As UInteger = 0 To tweetIndex_1.Count - 1
                 Dim obj = tweetIndex_1.GetObjectAt(i)
-                idisingarray.Add(obj.GetNamedString("file_name"))
+                file_name_buf.Add(obj.GetNamedString("file_name"))
             Next
         End If
 
@@ -104,7 +104,7 @@ Public Class AnalyzeTweetArchive
         If tweetIndex_2.Count > 0 Then
             For Each val As IJsonValue In tweetIndex_2
                 obj_buffer = val.GetObject
-                If idisingarray.Contains(obj_buffer.GetNamedString("file_name")) Then
+                If file_name_buf.Contains(obj_buffer.GetNamedString("file_name")) Then
                     Continue For
                 End If
                 ' Added index entries always get tweet_count reset to 0.
