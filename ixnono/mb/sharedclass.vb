@@ -40,7 +40,7 @@ Namespace mb
         End Sub
 
         ''' <summary>
-        ''' Shows value of maximum on the form's taskbar button.
+        ''' Shows value out of maximum on the form's taskbar button.
         ''' </summary>
         Public Sub SetTaskProgressValue(form As Form, value As ULong, maximum As ULong)
             TaskbarList().SetProgressValue(form.Handle, value, maximum)
